@@ -322,7 +322,7 @@ Namespace Rss
             End If
 
             If AuthorName <> String.Empty Then
-                xml.WriteElementString(DcCreatorElement, AuthorName)
+                xml.WriteElementString("creator", RssFeed.dcNamespace, AuthorName)
             End If
 
             For Each c As Category In Categories
@@ -380,6 +380,9 @@ Namespace Rss
         ''' DayFromString.
         ''' </summary>
         Friend Sub Load(ByVal xml As System.Xml.XmlReader)
+            ' Steps past the skipDays start tag, as SkipHours.Load does, so that it is not skipped
+            ' whole as an unknown element.
+            xml.Read()
             Do
                 If xml.NodeType = XmlNodeType.Element Then
                     Select Case xml.Name
@@ -650,10 +653,10 @@ Namespace Rss
 
         Friend Sub Save(ByVal xml As XmlWriter)
             xml.WriteStartElement(textInputElement)
-            xml.WriteAttributeString(titleElement, Title)
-            xml.WriteAttributeString(descriptionElement, Description)
-            xml.WriteAttributeString(nameElement, Name)
-            xml.WriteAttributeString(linkElement, Link)
+            xml.WriteElementString(titleElement, Title)
+            xml.WriteElementString(descriptionElement, Description)
+            xml.WriteElementString(nameElement, Name)
+            xml.WriteElementString(linkElement, Link)
             xml.WriteEndElement()
         End Sub
 

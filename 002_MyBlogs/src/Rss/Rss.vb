@@ -34,6 +34,8 @@ Namespace Rss
         ''' left unconsumed for the caller.
         ''' </summary>
         Friend Sub Load(ByVal xml As XmlReader)
+            ' Moves onto the domain attribute if it is present, as Source.Load does.
+            xml.MoveToAttribute(domainAttribute)
             Do
                 If xml.NodeType = XmlNodeType.Attribute And _
                     xml.Name = domainAttribute Then
@@ -285,6 +287,7 @@ Namespace Rss
         End Property
 
         Friend Sub Load(ByVal xml As XmlReader)
+            xml.MoveToAttribute(isPermaLinkAttribute)
             Do
                 If xml.NodeType = XmlNodeType.Attribute And _
                     xml.Name = isPermaLinkAttribute Then

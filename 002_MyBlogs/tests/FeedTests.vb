@@ -1,0 +1,130 @@
+Imports System.IO
+Imports Xunit
+
+Public Class FeedTests
+    Private Const RssFeedText As String = "<?xml version=""1.0""?>" &
+        "<rss version=""2.0"" xmlns:dc=""http://purl.org/dc/elements/1.1/"" xmlns:wfw=""http://wellformedweb.org/CommentAPI/""><channel>" &
+        "<title>Blog</title><link>http://example.com/</link><description>About</description><managingEditor>ed@example.com</managingEditor>" &
+        "<category domain=""dir"">News</category>" &
+        "<cloud domain=""rpc.example.com"" port=""80"" path=""/RPC2"" registerProcedure=""notify"" protocol=""xml-rpc""/>" &
+        "<image><url>http://example.com/i.png</url><title>Logo</title><link>http://example.com/</link><width>88</width><height>31</height></image>" &
+        "<textInput><title>Search</title><description>Find</description><name>q</name><link>http://example.com/s</link></textInput>" &
+        "<skipHours><hour>1</hour><hour>2</hour></skipHours><skipDays><day>Monday</day><day>Sunday</day></skipDays>" &
+        "<item><title>First</title><link>http://example.com/1</link><description>Text one</description><dc:creator>Ann</dc:creator>" &
+        "<pubDate>Sat, 07 Sep 2002 00:00:01 -0500</pubDate><category domain=""tags"">vb</category><comments>http://example.com/1#c</comments>" &
+        "<wfw:commentRss>{0}</wfw:commentRss><enclosure url=""http://example.com/a.mp3"" length=""123"" type=""audio/mpeg""/>" &
+        "<guid isPermaLink=""false"">g1</guid><source url=""http://example.org/rss"">Origin</source></item>" &
+        "<item><title>Second</title><dc:date>2002-09-08T00:00:00Z</dc:date></item>" &
+        "</channel></rss>"
+
+    Friend Shared Function WriteTemp(ByVal text As String) As String
+        Dim path As String = IO.Path.GetTempFileName()
+        File.WriteAllText(path, text)
+        Return path
+    End Function
+
+    ''' <summary>The values that Read gives and that Save writes back.</summary>
+    Private Shared Sub AssertRssValues(ByVal feed As Rss.RssFeed)
+        Assert.Equal("Blog", feed.Title)
+        Assert.Equal("http://example.com/", feed.ContentURL)
+        Assert.Equal("About", feed.Description)
+        Assert.Equal("ed@example.com", feed.AuthorName)
+        Assert.Equal("dir", feed.Categories(0).Domain)
+        Assert.Equal("News", feed.Categories(0).Value)
+        Assert.Equal(80, feed.Cloud.Port)
+        Assert.Equal("notify", feed.Cloud.RegisterProcedure)
+        Assert.Equal("Logo", feed.Image.Title)
+        Assert.Equal(31, feed.Image.Height)
+        Assert.Equal("Find", feed.TextInput.Description)
+        Assert.Equal("http://example.com/s", feed.TextInput.Link)
+        Assert.Equal({1, 2}, feed.SkipHours.ToArray())
+        Assert.Equal({DayOfWeek.Monday, DayOfWeek.Sunday}, feed.SkipDays.ToArray())
+        Assert.Equal(2, feed.Entries.Count)
+
+        Dim first As Rss.RssFeedEntry = CType(feed.Entries(0), Rss.RssFeedEntry)
+        Assert.Same(feed, first.Feed)
+        Assert.Equal("Blog", first.BlogTitle)
+        Assert.Equal("First", first.Title)
+        Assert.Equal("http://example.com/1", first.Url)
+        Assert.Equal("Text one", first.Description)
+        Assert.Equal("Ann", first.AuthorName)
+        Assert.Equal(New Date(2002, 9, 7, 5, 0, 1), first.PublicationDate)
+        Assert.Equal("tags", first.Categories(0).Domain)
+        Assert.Equal("vb", first.Categories(0).Value)
+        Assert.Equal("http://example.com/1#c", first.CommentsUrl)
+        Assert.Equal(123, first.Enclosure.Length)
+        Assert.Equal("audio/mpeg", first.Enclosure.Type)
+        Assert.Equal("g1", first.Id)
+        Assert.False(first.Guid.IsPermaLink)
+        Assert.Equal("http://example.org/rss", first.Source.Url)
+        Assert.Equal("Origin", first.Source.Value)
+        Assert.Equal("Second", feed.Entries(1).Title)
+    End Sub
+
+    <Fact>
+    Public Sub ReadsRss()
+        Dim feed As Rss.RssFeed = CType(New Blogs().Read(WriteTemp(String.Format(RssFeedText, "c.xml"))), Rss.RssFeed)
+        AssertRssValues(feed)
+        Assert.Equal("c.xml", feed.Entries(0).CommentRss)
+        Assert.Equal(New Date(2002, 9, 8), feed.Entries(1).PublicationDate)
+        Assert.Null(feed.Entries(0).Comments)
+    End Sub
+
+    <Fact>
+    Public Sub SavedRssReadsBack()
+        Dim path As String = WriteTemp(String.Format(RssFeedText, ""))
+        Call New Blogs().Read(path).Save(path)
+        AssertRssValues(CType(New Blogs().Read(path), Rss.RssFeed))
+    End Sub
+
+    <Fact>
+    Public Sub ContentThatIsNoFeedFails()
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Function() New Blogs().Read(WriteTemp("<html><body>no feed</body></html>")))
+        Assert.Contains("not valid RSS 2, RDF 1 or Atom", ex.Message)
+    End Sub
+
+    <Fact>
+    Public Sub ReadWithCommentsLoadsEachCommentFeed()
+        Dim comments As String = WriteTemp("<rss version=""2.0""><channel><title>Comments</title><item><title>Nice</title></item></channel></rss>")
+        Dim feed As Feed = New Blogs().Read(WriteTemp(String.Format(RssFeedText, comments)), True)
+        Assert.Equal("Nice", feed.Entries(0).Comments.Entries(0).Title)
+        Assert.Null(feed.Entries(1).Comments)
+    End Sub
+
+    <Fact>
+    Public Sub ReadLeavesOutEntriesBeforeTheSubscriptionDate()
+        Dim feed As Feed = New Blogs().Read(WriteTemp(String.Format(RssFeedText, "")), False, New Date(2002, 9, 7, 12, 0, 0))
+        Assert.Equal("Second", Assert.Single(feed.Entries).Title)
+    End Sub
+
+    <Fact>
+    Public Sub RefreshReadsAgainAndTellsOfErrors()
+        Dim path As String = WriteTemp("<rss version=""2.0""><channel><title>Old</title><item><title>A</title></item></channel></rss>")
+        Dim feed As Feed = New Blogs().Read(path)
+        Dim updated As FeedUpdatedArgs = Nothing, failed As FeedErrorArgs = Nothing
+        AddHandler feed.FeedUpdated, Sub(sender, e) updated = e
+        AddHandler feed.FeedError, Sub(sender, e) failed = e
+
+        File.WriteAllText(path, "<rss version=""2.0""><channel><title>New</title><item><title>B</title></item><item><title>C</title></item></channel></rss>")
+        feed.Refresh()
+        Assert.Same(feed, updated.NewFeed)
+        Assert.Equal("New", feed.Title)
+        Assert.Equal({"B", "C"}, feed.Entries.Select(Function(e) e.Title).ToArray())
+        Assert.Null(failed)
+
+        File.WriteAllText(path, "<rss><channel><title>cut")
+        feed.Refresh()
+        Assert.Same(feed, failed.ErrorFeed)
+        Assert.False(String.IsNullOrEmpty(failed.ErrorString))
+    End Sub
+
+    <Fact>
+    Public Sub ParseDateReadsRfc822AndW3cDates()
+        Assert.Equal(New Date(2002, 9, 7, 0, 0, 1), Feed.ParseDate("Sat, 07 Sep 2002 00:00:01 GMT"))
+        Assert.Equal(New Date(2002, 9, 7, 5, 0, 1), Feed.ParseDate("Sat, 07 Sep 2002 00:00:01 -0500"))
+        Assert.Equal(New Date(2002, 9, 7, 0, 0, 1), Feed.ParseDate("2002-09-07T00:00:01Z"))
+        Assert.Equal(New Date(2003, 12, 13, 17, 30, 2), Feed.ParseDate("2003-12-13T18:30:02+01:00"))
+        Assert.Equal(New Date(2002, 9, 7), Feed.ParseDate("2002-09-07"))
+        Assert.Equal(Date.MinValue, Feed.ParseDate("not a date"))
+    End Sub
+End Class
