@@ -127,4 +127,79 @@ Public Class FeedTests
         Assert.Equal(New Date(2002, 9, 7), Feed.ParseDate("2002-09-07"))
         Assert.Equal(Date.MinValue, Feed.ParseDate("not a date"))
     End Sub
+    Private Const RdfFeedText As String = "<?xml version=""1.0""?>" &
+        "<rdf:RDF xmlns:rdf=""http://www.w3.org/1999/02/22-rdf-syntax-ns#"" xmlns=""http://purl.org/rss/1.0/"" xmlns:dc=""http://purl.org/dc/elements/1.1/"">" &
+        "<channel rdf:about=""http://example.com/""><title>Rdf Blog</title><link>http://example.com/</link><description>About</description>" &
+        "<dc:creator>Ann</dc:creator><image rdf:resource=""http://example.com/i.png""/>" &
+        "<items><rdf:Seq><rdf:li rdf:resource=""http://example.com/1""/></rdf:Seq></items><textinput rdf:resource=""http://example.com/s""/></channel>" &
+        "<image rdf:about=""http://example.com/""><url>http://example.com/i.png</url><title>Logo</title><link>http://example.com/</link></image>" &
+        "<item rdf:about=""http://example.com/1""><title>First</title><link>http://example.com/1</link><description>Text one</description>" &
+        "<dc:creator>Bob</dc:creator><dc:date>2002-09-07T00:00:01Z</dc:date></item>" &
+        "<textinput rdf:about=""http://example.com/s""><title>Search</title><description>Find</description><name>q</name><link>http://example.com/s</link></textinput>" &
+        "</rdf:RDF>"
+
+    Private Shared Sub AssertRdfValues(ByVal feed As Rdf.RdfFeed)
+        Assert.Equal("Rdf Blog", feed.Title)
+        Assert.Equal("http://example.com/", feed.ContentURL)
+        Assert.Equal("About", feed.Description)
+        Assert.Equal("Ann", feed.AuthorName)
+        Assert.Equal("Logo", feed.Image.Title)
+        Assert.Equal("http://example.com/i.png", feed.Image.Url)
+        Assert.Equal("Search", feed.TextInput.Title)
+        Assert.Equal("q", feed.TextInput.Name)
+        Dim entry As Rdf.RdfFeedEntry = CType(Assert.Single(feed.Entries), Rdf.RdfFeedEntry)
+        Assert.Equal("Rdf Blog", entry.BlogTitle)
+        Assert.Equal("First", entry.Title)
+        Assert.Equal("http://example.com/1", entry.Url)
+        Assert.Equal("Text one", entry.Description)
+        Assert.Equal("Bob", entry.dcCreator)
+        Assert.Equal(New Date(2002, 9, 7, 0, 0, 1), entry.dcDate)
+    End Sub
+
+    <Fact>
+    Public Sub ReadsRdf()
+        AssertRdfValues(CType(New Blogs().Read(WriteTemp(RdfFeedText)), Rdf.RdfFeed))
+    End Sub
+
+    <Fact>
+    Public Sub SavedRdfReadsBack()
+        Dim path As String = WriteTemp(RdfFeedText)
+        Call New Blogs().Read(path).Save(path)
+        AssertRdfValues(CType(New Blogs().Read(path), Rdf.RdfFeed))
+    End Sub
+
+    ' No whitespace follows the generator, so a Read too many would step into the entry.
+    Private Const AtomFeedText As String = "<?xml version=""1.0"" encoding=""utf-8""?>" &
+        "<feed version=""0.3"" xmlns=""http://purl.org/atom/ns#""><title>Atom Blog</title>" &
+        "<link rel=""alternate"" type=""text/html"" href=""http://example.com/""/><author><name>Ann</name><email>ann@example.com</email></author>" &
+        "<generator url=""http://example.com/gen"" version=""1.0"">Gen</generator><entry><title>First</title>" &
+        "<link rel=""alternate"" type=""text/html"" href=""http://example.com/1""/><id>tag:example.com,2003:1</id><summary>Text one</summary></entry></feed>"
+
+    Private Shared Sub AssertAtomValues(ByVal feed As Atom.AtomFeed)
+        Assert.Equal("Atom Blog", feed.Title)
+        Assert.Equal("http://example.com/", feed.ContentURL)
+        Assert.Equal("alternate", feed.Link.Rel)
+        Assert.Equal("Ann", feed.AuthorName)
+        Assert.Equal("ann@example.com", feed.Author.Email)
+        Assert.Equal("Gen", feed.Generator.Content)
+        Assert.Equal("1.0", feed.Generator.Version)
+        Dim entry As FeedEntry = Assert.Single(feed.Entries)
+        Assert.Equal("Atom Blog", entry.BlogTitle)
+        Assert.Equal("First", entry.Title)
+        Assert.Equal("http://example.com/1", entry.Url)
+        Assert.Equal("tag:example.com,2003:1", entry.Id)
+        Assert.Equal("Text one", entry.Description)
+    End Sub
+
+    <Fact>
+    Public Sub ReadsAtom()
+        AssertAtomValues(CType(New Blogs().Read(WriteTemp(AtomFeedText)), Atom.AtomFeed))
+    End Sub
+
+    <Fact>
+    Public Sub SavedAtomReadsBack()
+        Dim path As String = WriteTemp(AtomFeedText)
+        Call New Blogs().Read(path).Save(path)
+        AssertAtomValues(CType(New Blogs().Read(path), Atom.AtomFeed))
+    End Sub
 End Class

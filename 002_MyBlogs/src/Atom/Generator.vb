@@ -43,13 +43,14 @@ Public Class Generator
 
     Friend Sub Load(ByVal xml As XmlReader)
         ' The attributes are read first, because ReadElementContentAsString moves the reader past
-        ' the element and its attributes.
+        ' the element and its attributes, onto the next node; so Read runs only where it did not.
         If xml.NodeType = XmlNodeType.Element And xml.Name = generatorElement Then
             Url = xml.GetAttribute(urlAttribute)
             Version = xml.GetAttribute(versionAttribute)
             Content = xml.ReadElementContentAsString()
+        Else
+            xml.Read()
         End If
-        xml.Read()
     End Sub
 
     Friend Sub Save(ByVal xml As XmlWriter)
