@@ -111,10 +111,11 @@ Public MustInherit Class PublishProvider
     End Function
 
     Protected Function GetStringFromMemStream(ByVal memStream As MemoryStream) As String
-        ' Skips the first byte and decodes the rest as UTF-8. For a 10-byte stream the array
-        ' holds 9 bytes, read from offset 1.
-        Dim sArr(CInt(memStream.Length) - 2) As Byte
-        memStream.Seek(1, SeekOrigin.Begin)
+        ' Skips the whole UTF-8 preamble, the three-byte byte order mark that ComposeEntry's
+        ' writer puts first, and decodes the rest as UTF-8.
+        Dim preamble As Integer = System.Text.Encoding.UTF8.GetPreamble().Length
+        Dim sArr(CInt(memStream.Length) - preamble - 1) As Byte
+        memStream.Seek(preamble, SeekOrigin.Begin)
         memStream.Read(sArr, 0, sArr.GetLength(0))
         Dim str As String = System.Text.Encoding.UTF8.GetString(sArr)
         Return str

@@ -1,0 +1,45 @@
+Imports Xunit
+
+Public Class PublishTests
+    Implements IDisposable
+
+    Private ReadOnly server As Stubs.BlogServer = StartBlogServer()
+    Private ReadOnly endpoint As String = server.Url & "blogs/metablogapi.aspx"
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        server.Stop()
+    End Sub
+
+    <Fact>
+    Public Sub PublishesByBlogUrl()
+        Dim blogs As New Blogs
+        blogs.PublishEntry(PublishFormat.MetaWebLog, server.Url & "blogs/myblog/default.aspx", "ann", "secret", "Hello", "First post")
+        Assert.Equal({"myblog", "Hello", "First post"}, server.Posts("1"))
+    End Sub
+
+    <Fact>
+    Public Sub PublishesByEndpointAndBlogId()
+        Dim blogs As New Blogs
+        blogs.PublishEntry(PublishFormat.MoveableType, endpoint, "other", "ann", "secret", "Hi", "Text")
+        Assert.Equal({"other", "Hi", "Text"}, server.Posts("1"))
+    End Sub
+
+    <Fact>
+    Public Sub EditsAPost()
+        Dim blogs As New Blogs
+        blogs.PublishEntry(PublishFormat.MetaWebLog, endpoint, "myblog", "ann", "secret", "Hi", "Text")
+        blogs.EditEntry(PublishFormat.MetaWebLog, endpoint, "1", "ann", "secret", "Hi again", "New text")
+        Assert.Equal({"myblog", "Hi again", "New text"}, Assert.Single(server.Posts).Value)
+    End Sub
+
+    <Fact>
+    Public Sub PublishingErrorsAreThrown()
+        Dim blogs As New Blogs
+        Dim fault As Exception = Assert.ThrowsAny(Of Exception)(Sub() blogs.PublishEntry(PublishFormat.MetaWebLog, endpoint, "myblog", "ann", "wrong", "Hi", "Text"))
+        Assert.Equal("Wrong user name or password", fault.Message)
+        Assert.Throws(Of ArgumentException)(Sub() blogs.PublishEntry(PublishFormat.MetaWebLog, "not a url", "ann", "secret", "Hi", "Text"))
+        Assert.Throws(Of ArgumentException)(Sub() blogs.PublishEntry(PublishFormat.MetaWebLog, server.Url & "default.aspx", "ann", "secret", "Hi", "Text"))
+        Assert.ThrowsAny(Of Exception)(Sub() blogs.PublishEntry(PublishFormat.Unknown, endpoint, "myblog", "ann", "secret", "Hi", "Text"))
+        Assert.Empty(server.Posts)
+    End Sub
+End Class
