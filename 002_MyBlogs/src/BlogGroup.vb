@@ -88,8 +88,8 @@ Public Class BlogGroup
 
     ''' <summary>
     ''' Writes opml and body, then one outline per group with one nested outline per blog. The
-    ''' target is opened with WebClient.OpenWrite, so it can be a local path or a URI that accepts
-    ''' uploads.
+    ''' target can be a local path, written through a file stream, or a URI that accepts uploads,
+    ''' opened with WebClient.OpenWrite.
     ''' </summary>
     Friend Shared Sub WriteOpml(ByVal blogList As List(Of BlogGroup), ByVal url As String)
 
@@ -97,9 +97,15 @@ Public Class BlogGroup
 
         Dim client As New System.Net.WebClient()
         Dim o As IO.Stream = Nothing, writer As XmlWriter = Nothing
+        Dim target As Uri = Nothing
 
         Try
-            o = client.OpenWrite(url)
+            ' WebClient.OpenWrite on a file waits for a response that never comes.
+            If Uri.TryCreate(url, UriKind.Absolute, target) AndAlso Not target.IsFile Then
+                o = client.OpenWrite(url)
+            Else
+                o = IO.File.Create(If(target Is Nothing, url, target.LocalPath))
+            End If
             writer = XmlWriter.Create(o)
 
             writer.WriteStartElement("opml")
