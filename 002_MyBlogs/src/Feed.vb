@@ -7,6 +7,9 @@ Imports System.Xml
 ''' format's class loads and saves its own elements through the Load and Save methods of its parts.
 ''' </summary>
 Public MustInherit Class Feed
+    ''' <summary>The Dublin Core namespace, of dc:creator and dc:date.</summary>
+    Friend Const dcNamespace As String = "http://purl.org/dc/elements/1.1/"
+
     Public Property Title() As String
     Public Property ContentURL() As String
     Public Property AuthorName() As String

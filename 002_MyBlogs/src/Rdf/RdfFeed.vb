@@ -10,7 +10,6 @@ Namespace Rdf
 
         Friend Const rdfNamespace As String = "http://www.w3.org/1999/02/22-rdf-syntax-ns#"
         Friend Const rssNamespace As String = "http://purl.org/rss/1.0/"
-        Friend Const dcNamespace As String = "http://purl.org/dc/elements/1.1/"
 
         Public Property Image() As Image
         Public Property TextInput() As TextInput

@@ -8,8 +8,6 @@ Namespace Rss
     Public Class RssFeed
         Inherits Feed
 
-        Friend Const dcNamespace As String = "http://purl.org/dc/elements/1.1/"
-
         Public Property Categories() As List(Of Category)
         Public Property Cloud() As Cloud
         Public Property Image() As Image
