@@ -71,6 +71,8 @@ Public MustInherit Class PublishProvider
 
     Protected Function CreateHTTPRequest(ByVal address As String, ByVal content As String) As System.Net.HttpWebRequest
         Dim request As System.Net.HttpWebRequest = CType(System.Net.WebRequest.Create(address), System.Net.HttpWebRequest)
+        ' The call is sent as the UTF-8 that ComposeEntry declares, so its length is the bytes' count.
+        Dim bytes As Byte() = System.Text.Encoding.UTF8.GetBytes(content)
 
         Try
             request.UseDefaultCredentials = True
@@ -83,9 +85,7 @@ Public MustInherit Class PublishProvider
 
             'write the request to the stream
             Dim stream As System.IO.Stream = request.GetRequestStream
-            ' ASCII gives one byte per character, so content.Length is also the byte count.
-            ' Characters outside ASCII are sent as '?'.
-            stream.Write(New System.Text.ASCIIEncoding().GetBytes(content), 0, content.Length)
+            stream.Write(bytes, 0, bytes.Length)
             stream.Flush()
             stream.Close()
 
@@ -103,7 +103,7 @@ Public MustInherit Class PublishProvider
 
         'write the request to the stream
         Dim __stream As System.IO.Stream = request.GetRequestStream
-        __stream.Write(New System.Text.ASCIIEncoding().GetBytes(content), 0, content.Length)
+        __stream.Write(bytes, 0, bytes.Length)
         __stream.Flush()
         __stream.Close()
 
@@ -231,6 +231,8 @@ Public Class MetaWebLogPublishProvider
             ' fetched.
             doc.XmlResolver = Nothing
             postResponse = New StreamReader(HTTPWebRes.GetResponseStream()).ReadToEnd()
+            ' Closing the answer gives its connection back, so later calls to the server don't wait.
+            HTTPWebRes.Close()
 
             doc.LoadXml(postResponse)
 

@@ -25,6 +25,19 @@ Public Class PublishTests
     End Sub
 
     <Fact>
+    Public Sub PublishesThreePostsInOneRunWithTextOutsideAscii()
+        Dim blogs As New Blogs
+        Dim publishing As Task = Task.Run(Sub()
+                                              For Each title As String In {"One", "Crème brûlée", "Three"}
+                                                  blogs.PublishEntry(PublishFormat.MetaWebLog, endpoint, "myblog", "ann", "secret", title, "Zürich – 5 €")
+                                              Next
+                                          End Sub)
+        Assert.True(publishing.Wait(TimeSpan.FromSeconds(30)), "the posts were not all published")
+        Assert.Equal(3, server.Posts.Count)
+        Assert.Equal({"myblog", "Crème brûlée", "Zürich – 5 €"}, server.Posts("2"))
+    End Sub
+
+    <Fact>
     Public Sub EditsAPost()
         Dim blogs As New Blogs
         blogs.PublishEntry(PublishFormat.MetaWebLog, endpoint, "myblog", "ann", "secret", "Hi", "Text")
