@@ -73,8 +73,34 @@ Public Class FeedTests
     <Fact>
     Public Sub SavedRssReadsBack()
         Dim path As String = WriteTemp(String.Format(RssFeedText, ""))
-        Call New Blogs().Read(path).Save(path)
+        ' The pubDate is written with English names whatever the user's culture.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+        Try
+            Call New Blogs().Read(path).Save(path)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
         AssertRssValues(CType(New Blogs().Read(path), Rss.RssFeed))
+    End Sub
+
+    <Fact>
+    Public Sub ReadsSelfClosingPartsAndWhatFollowsThem()
+        Dim path As String = WriteTemp("<rss version=""2.0""><channel><title>Blog</title><skipDays/>" &
+            "<item><enclosure type=""audio/mpeg"" extra=""x"" url=""http://example.com/a.mp3""/><title>First</title>" &
+            "<guid isPermaLink=""false""/><source url=""http://example.org/rss""/><link>http://example.com/1</link></item>" &
+            "<item><title>Second</title></item></channel></rss>")
+        ' A part that looked for an end tag it doesn't have read on forever.
+        Dim reading As Task(Of Feed) = Task.Run(Function() New Blogs().Read(path))
+        Assert.True(reading.Wait(TimeSpan.FromSeconds(10)), "the feed was not read")
+        Dim feed As Rss.RssFeed = CType(reading.Result, Rss.RssFeed)
+        Assert.Empty(feed.SkipDays)
+        Assert.Equal({"First", "Second"}, feed.Entries.Select(Function(e) e.Title).ToArray())
+        Dim first As Rss.RssFeedEntry = CType(feed.Entries(0), Rss.RssFeedEntry)
+        Assert.Equal("http://example.com/a.mp3", first.Enclosure.Url)
+        Assert.False(first.Guid.IsPermaLink)
+        Assert.Equal("http://example.org/rss", first.Source.Url)
+        Assert.Equal("http://example.com/1", first.Url)
     End Sub
 
     <Fact>
@@ -134,7 +160,7 @@ Public Class FeedTests
         "<items><rdf:Seq><rdf:li rdf:resource=""http://example.com/1""/></rdf:Seq></items><textinput rdf:resource=""http://example.com/s""/></channel>" &
         "<image rdf:about=""http://example.com/""><url>http://example.com/i.png</url><title>Logo</title><link>http://example.com/</link></image>" &
         "<item rdf:about=""http://example.com/1""><title>First</title><link>http://example.com/1</link><description>Text one</description>" &
-        "<dc:creator>Bob</dc:creator><dc:date>2002-09-07T00:00:01Z</dc:date></item>" &
+        "<dc:creator>Bob</dc:creator><dc:date>2002-09-07T00:00:01Z</dc:date><dc:subject>VB</dc:subject><dc:publisher>Pub</dc:publisher></item>" &
         "<textinput rdf:about=""http://example.com/s""><title>Search</title><description>Find</description><name>q</name><link>http://example.com/s</link></textinput>" &
         "</rdf:RDF>"
 
@@ -154,6 +180,8 @@ Public Class FeedTests
         Assert.Equal("Text one", entry.Description)
         Assert.Equal("Bob", entry.dcCreator)
         Assert.Equal(New Date(2002, 9, 7, 0, 0, 1), entry.dcDate)
+        Assert.Equal("VB", entry.dcSubject)
+        Assert.Equal("Pub", entry.dcPublisher)
     End Sub
 
     <Fact>
@@ -173,7 +201,8 @@ Public Class FeedTests
         "<feed version=""0.3"" xmlns=""http://purl.org/atom/ns#""><title>Atom Blog</title>" &
         "<link rel=""alternate"" type=""text/html"" href=""http://example.com/""/><author><name>Ann</name><email>ann@example.com</email></author>" &
         "<generator url=""http://example.com/gen"" version=""1.0"">Gen</generator><entry><title>First</title>" &
-        "<link rel=""alternate"" type=""text/html"" href=""http://example.com/1""/><id>tag:example.com,2003:1</id><summary>Text one</summary></entry></feed>"
+        "<link rel=""alternate"" type=""text/html"" href=""http://example.com/1""/><id>tag:example.com,2003:1</id><created>2003-12-13T18:30:02Z</created>" &
+        "<summary>Text one</summary></entry></feed>"
 
     Private Shared Sub AssertAtomValues(ByVal feed As Atom.AtomFeed)
         Assert.Equal("Atom Blog", feed.Title)
@@ -189,6 +218,7 @@ Public Class FeedTests
         Assert.Equal("http://example.com/1", entry.Url)
         Assert.Equal("tag:example.com,2003:1", entry.Id)
         Assert.Equal("Text one", entry.Description)
+        Assert.Equal(New Date(2003, 12, 13, 18, 30, 2), entry.PublicationDate.ToUniversalTime())
     End Sub
 
     <Fact>
@@ -199,7 +229,16 @@ Public Class FeedTests
     <Fact>
     Public Sub SavedAtomReadsBack()
         Dim path As String = WriteTemp(AtomFeedText)
-        Call New Blogs().Read(path).Save(path)
-        AssertAtomValues(CType(New Blogs().Read(path), Atom.AtomFeed))
+        ' Outside UTC the dates are read in local time, and must be saved in GMT.
+        Dim zone As String = Environment.GetEnvironmentVariable("TZ")
+        Environment.SetEnvironmentVariable("TZ", "Europe/Berlin")
+        TimeZoneInfo.ClearCachedData()
+        Try
+            Call New Blogs().Read(path).Save(path)
+            AssertAtomValues(CType(New Blogs().Read(path), Atom.AtomFeed))
+        Finally
+            Environment.SetEnvironmentVariable("TZ", zone)
+            TimeZoneInfo.ClearCachedData()
+        End Try
     End Sub
 End Class

@@ -240,7 +240,7 @@ Public Class AtomFeedEntry
 
     Friend Sub Save(ByVal xml As XmlWriter)
         ' Uses en-US with user overrides off, so the day and month names in the RFC1123 text are
-        ' the same on every machine.
+        ' the same on every machine. Dates are turned into GMT, which the pattern names.
         Dim rfcDateFormat As Globalization.DateTimeFormatInfo = New System.Globalization.CultureInfo("en-US", False).DateTimeFormat
 
         xml.WriteStartElement(entryElement)
@@ -252,9 +252,9 @@ Public Class AtomFeedEntry
         If Not Me.Contributor Is Nothing Then Me.Contributor.Save(xml)
         If Me.Id <> String.Empty Then xml.WriteElementString(idElement, Me.Id) 'required
         ' Date.MinValue is the "never set" marker seeded by the constructor.
-        If Me.Modified <> Date.MinValue Then xml.WriteElementString(modifiedElement, Me.Modified.ToString(rfcDateFormat.RFC1123Pattern))
-        If Me.Issued <> Date.MinValue Then xml.WriteElementString(issuedElement, Me.Issued.ToString(rfcDateFormat.RFC1123Pattern))
-        If Me.Created <> Date.MinValue Then xml.WriteElementString(createdElement, Me.Created.ToString(rfcDateFormat.RFC1123Pattern))
+        If Me.Modified <> Date.MinValue Then xml.WriteElementString(modifiedElement, Me.Modified.ToUniversalTime().ToString(rfcDateFormat.RFC1123Pattern, rfcDateFormat))
+        If Me.Issued <> Date.MinValue Then xml.WriteElementString(issuedElement, Me.Issued.ToUniversalTime().ToString(rfcDateFormat.RFC1123Pattern, rfcDateFormat))
+        If Me.Created <> Date.MinValue Then xml.WriteElementString(createdElement, Me.Created.ToUniversalTime().ToString(rfcDateFormat.RFC1123Pattern, rfcDateFormat))
         If Me.Summary <> String.Empty Then xml.WriteElementString(summaryElement, Me.Description)
         If Me.Content <> String.Empty Then xml.WriteElementString(contentElement, Me.Content)
 

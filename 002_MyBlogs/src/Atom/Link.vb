@@ -60,7 +60,7 @@ Public Class Link
     Friend Sub Load(ByVal xml As XmlReader)
         Dim name As String
 
-        xml.MoveToAttribute(0)
+        xml.MoveToFirstAttribute()
         While True
             ' The NodeType check keeps the Select from acting on anything but an attribute node.
             If xml.NodeType = XmlNodeType.Attribute Then

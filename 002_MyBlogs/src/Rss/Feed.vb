@@ -300,8 +300,8 @@ Namespace Rss
         End Sub
 
         Friend Sub Save(ByVal xml As XmlWriter)
-            ' The culture here supplies only the RFC 1123 pattern string. False turns off user
-            ' overrides of that culture.
+            ' The culture supplies the RFC 1123 pattern and its English day and month names. False
+            ' turns off user overrides of that culture.
             Dim culture As New CultureInfo("en-US", False)
 
             xml.WriteStartElement(ItemElement)
@@ -345,7 +345,7 @@ Namespace Rss
 
             ' Date.MinValue means no pubDate was set, so the element is omitted.
             If PubDate <> Date.MinValue Then
-                xml.WriteElementString(PubDateElement, PubDate.ToString(culture.DateTimeFormat.RFC1123Pattern))
+                xml.WriteElementString(PubDateElement, PubDate.ToUniversalTime().ToString(culture.DateTimeFormat.RFC1123Pattern, culture))
             End If
 
             'The original RSS feed that this post came from.
@@ -376,13 +376,15 @@ Namespace Rss
 #Region "Methods"
 
         ''' <summary>
-        ''' This returns only at the skipDays end tag. Each day element is read and passed through
-        ''' DayFromString.
+        ''' This returns at the skipDays end tag or at the end of input. Each day element is read and
+        ''' passed through DayFromString.
         ''' </summary>
         Friend Sub Load(ByVal xml As System.Xml.XmlReader)
             ' Steps past the skipDays start tag, as SkipHours.Load does, so that it is not skipped
-            ' whole as an unknown element.
+            ' whole as an unknown element. A self-closing skipDays has no days and no end tag.
+            Dim isEmpty As Boolean = xml.IsEmptyElement
             xml.Read()
+            If isEmpty Then Return
             Do
                 If xml.NodeType = XmlNodeType.Element Then
                     Select Case xml.Name
@@ -394,7 +396,7 @@ Namespace Rss
                 ElseIf xml.NodeType = XmlNodeType.EndElement And xml.Name = skipDaysElement Then
                     Return
                 Else
-                    xml.Read()
+                    If Not xml.Read() Then Return
                 End If
             Loop
         End Sub
@@ -530,7 +532,9 @@ Namespace Rss
 
         Friend Sub Load(ByVal xml As System.Xml.XmlReader)
             ' This moves onto the url attribute if it is present, and otherwise leaves the reader
-            ' on the source element. A Read from the attribute goes on to the element's content.
+            ' on the source element. A Read from the attribute goes on to the element's content, or
+            ' past a self-closing source, which has no end tag to stop at.
+            Dim isEmpty As Boolean = xml.IsEmptyElement
             xml.MoveToAttribute(urlElement)
             Do
                 If xml.NodeType = XmlNodeType.Attribute And xml.Name = urlElement Then
@@ -540,12 +544,12 @@ Namespace Rss
                     Me.Value = xml.Value
                     xml.Read()
                 ElseIf xml.NodeType = XmlNodeType.EndElement And xml.Name = sourceElement Then
-                    ' Loading stops only at the source end tag.
+                    ' Loading stops at the source end tag, or after one step past a self-closing source.
                     Return
                 Else
                     xml.Read()
                 End If
-            Loop
+            Loop Until isEmpty
         End Sub
 
         Friend Sub Save(ByVal xml As XmlWriter)

@@ -31,9 +31,10 @@ Namespace Rss
 
         ''' <summary>
         ''' The last Text node seen wins. The loop ends at the first end tag of any name, which is
-        ''' left unconsumed for the caller.
+        ''' left unconsumed for the caller, or one step past a self-closing category.
         ''' </summary>
         Friend Sub Load(ByVal xml As XmlReader)
+            Dim isEmpty As Boolean = xml.IsEmptyElement
             ' Moves onto the domain attribute if it is present, as Source.Load does.
             xml.MoveToAttribute(domainAttribute)
             Do
@@ -49,7 +50,7 @@ Namespace Rss
                 Else
                     xml.Read()
                 End If
-            Loop
+            Loop Until isEmpty
         End Sub
 
         Friend Sub Save(ByVal xml As XmlWriter)
@@ -234,7 +235,7 @@ Namespace Rss
                         Case typeAttribute
                             Type = xml.Value
                         Case Else
-                            xml.Skip()
+                            ' Other attributes are passed over; Skip here would skip the element.
                     End Select
 
                 End If
@@ -287,6 +288,8 @@ Namespace Rss
         End Property
 
         Friend Sub Load(ByVal xml As XmlReader)
+            ' A self-closing guid has no end tag; one step takes the reader past it.
+            Dim isEmpty As Boolean = xml.IsEmptyElement
             xml.MoveToAttribute(isPermaLinkAttribute)
             Do
                 If xml.NodeType = XmlNodeType.Attribute And _
@@ -304,7 +307,7 @@ Namespace Rss
                 Else
                     xml.Read()
                 End If
-            Loop
+            Loop Until isEmpty
         End Sub
 
         Friend Sub Save(ByVal xml As XmlWriter)
