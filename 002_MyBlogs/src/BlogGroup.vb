@@ -33,55 +33,60 @@ Public Class BlogGroup
         tmpGroup.Name = "Group1"
         reader = XmlReader.Create(url)
 
-        While reader.Read()
-            Dim str As String = String.Empty
-            Dim title As String = String.Empty
-            Dim xmlUrl As String = String.Empty
-            Dim htmlUrl As String = String.Empty
+        ' Closing the reader closes the file or network stream it opened, on every way out.
+        Try
+            While reader.Read()
+                Dim str As String = String.Empty
+                Dim title As String = String.Empty
+                Dim xmlUrl As String = String.Empty
+                Dim htmlUrl As String = String.Empty
 
-            ' We're only looking for elements.
-            If reader.NodeType = XmlNodeType.Element Then
-                ' Lets see if this is a outline element.
-                If reader.Name = "outline" Then
-                    str = reader.GetAttribute("text")
-                    title = reader.GetAttribute("title")
-                    xmlUrl = reader.GetAttribute("xmlUrl")
-                    htmlUrl = reader.GetAttribute("htmlUrl")
+                ' We're only looking for elements.
+                If reader.NodeType = XmlNodeType.Element Then
+                    ' Lets see if this is a outline element.
+                    If reader.Name = "outline" Then
+                        str = reader.GetAttribute("text")
+                        title = reader.GetAttribute("title")
+                        xmlUrl = reader.GetAttribute("xmlUrl")
+                        htmlUrl = reader.GetAttribute("htmlUrl")
 
-                    ' A folder is an outline with content; a feed is a self-closing outline.
-                    If Not reader.IsEmptyElement Then
-                        tmpGroup = New BlogGroup
+                        ' A folder is an outline with content; a feed is a self-closing outline.
+                        If Not reader.IsEmptyElement Then
+                            tmpGroup = New BlogGroup
 
-                        ' Name the group after the text attribute, else after the title.
-                        If str <> String.Empty Then
-                            tmpGroup.Name = str
-                        ElseIf title <> String.Empty Then
-                            tmpGroup.Name = title
+                            ' Name the group after the text attribute, else after the title.
+                            If str <> String.Empty Then
+                                tmpGroup.Name = str
+                            ElseIf title <> String.Empty Then
+                                tmpGroup.Name = title
+                            Else
+                                tmpGroup.Name = "Group1"
+                            End If
+                            ' Add the new group.
+                            groupList.Add(tmpGroup)
                         Else
-                            tmpGroup.Name = "Group1"
-                        End If
-                        ' Add the new group.
-                        groupList.Add(tmpGroup)
-                    Else
-                        ' A self-closing outline missing either URL is dropped.
-                        If xmlUrl <> String.Empty And htmlUrl <> String.Empty Then
-                            Dim c As New BlogInfo
-                            c.Title = title
-                            c.FeedUrl = xmlUrl
-                            c.Url = htmlUrl
-                            tmpGroup.Add(c)
-                            ' Contains compares by reference here. The default group is added on
-                            ' its first blog, and folder groups are already in the list.
-                            If Not groupList.Contains(tmpGroup) Then groupList.Add(tmpGroup)
-                        End If
+                            ' A self-closing outline missing either URL is dropped.
+                            If xmlUrl <> String.Empty And htmlUrl <> String.Empty Then
+                                Dim c As New BlogInfo
+                                c.Title = title
+                                c.FeedUrl = xmlUrl
+                                c.Url = htmlUrl
+                                tmpGroup.Add(c)
+                                ' Contains compares by reference here. The default group is added on
+                                ' its first blog, and folder groups are already in the list.
+                                If Not groupList.Contains(tmpGroup) Then groupList.Add(tmpGroup)
+                            End If
 
+                        End If
                     End If
-                End If
 
-            ElseIf reader.NodeType = XmlNodeType.EndElement And reader.Name = "opml" Then
-                Return groupList
-            End If
-        End While
+                ElseIf reader.NodeType = XmlNodeType.EndElement And reader.Name = "opml" Then
+                    Return groupList
+                End If
+            End While
+        Finally
+            reader.Close()
+        End Try
 
         Return groupList
     End Function
@@ -123,7 +128,8 @@ Public Class BlogGroup
                     writer.WriteAttributeString("xmlUrl", feed.FeedUrl)
                     writer.WriteEndElement()
                 Next
-                writer.WriteEndElement()
+                ' A group with no blogs is written with an end tag, so it is not read as a blog.
+                writer.WriteFullEndElement()
             Next
 
             writer.WriteEndElement()

@@ -31,5 +31,7 @@ Public Class OpmlTests
         Assert.Equal({"Ann", "Bob"}, back.Select(Function(b) b.Title).ToArray())
         Assert.Equal({"http://ann.example/", "http://bob.example/"}, back.Select(Function(b) b.Url).ToArray())
         Assert.Equal({"http://ann.example/rss", "http://bob.example/atom"}, back.Select(Function(b) b.FeedUrl).ToArray())
+        ' ReadOpml has closed the file, so the list can be written back where it came from.
+        Call New Blogs().WriteOpml(New List(Of BlogGroup) From {back}, path)
     End Sub
 End Class
