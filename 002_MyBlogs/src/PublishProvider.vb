@@ -160,9 +160,8 @@ Public MustInherit Class PublishProvider
                 End If
                 If seg > 1 Then
                     blogID = uri.Segments(seg - 1)
-                    ' Replace removes every occurrence of the segment text in the URL, not
-                    ' only the trailing one.
-                    apiURL = apiURL.Replace(blogID, "")
+                    ' Only the trailing segment is removed, so a parent of the same name stays.
+                    apiURL = apiURL.Remove(apiURL.LastIndexOf(blogID))
                     blogID = blogID.Trim(CChar("/"))
                     If My.Settings.MetablogAPIEndpoint = "" Then
                         apiURL = apiURL + "metablog.aspx"
@@ -219,7 +218,13 @@ Public Class MetaWebLogPublishProvider
         HTTPWebReq = CreateHTTPRequest(serviceAPIURL, xml)
         ' GetResponse throws WebException for error status codes, so the non-OK branch below
         ' sees only the remaining non-error statuses.
-        HTTPWebRes = CType(HTTPWebReq.GetResponse(), System.Net.HttpWebResponse)
+        Try
+            HTTPWebRes = CType(HTTPWebReq.GetResponse(), System.Net.HttpWebResponse)
+        Catch ex As System.Net.WebException When ex.Response IsNot Nothing
+            ' The answer that the exception holds keeps its connection until it is closed.
+            ex.Response.Close()
+            Throw
+        End Try
 
         If HTTPWebRes.StatusCode = Net.HttpStatusCode.OK Then
             Dim postResponse As String = ""
@@ -252,7 +257,9 @@ Public Class MetaWebLogPublishProvider
             End If
 
         Else
-            Throw New Exception(HTTPWebRes.StatusDescription)
+            Dim status As String = HTTPWebRes.StatusDescription
+            HTTPWebRes.Close()
+            Throw New Exception(status)
         End If
     End Sub
 

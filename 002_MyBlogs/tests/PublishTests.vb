@@ -55,4 +55,30 @@ Public Class PublishTests
         Assert.ThrowsAny(Of Exception)(Sub() blogs.PublishEntry(PublishFormat.Unknown, endpoint, "myblog", "ann", "secret", "Hi", "Text"))
         Assert.Empty(server.Posts)
     End Sub
+
+    <Fact>
+    Public Sub AnswersOtherThanOkAreThrownWithoutHoldingTheConnection()
+        Dim accepting As New Net.HttpListener
+        accepting.Prefixes.Add("http://127.0.0.1:" & FreePort() & "/")
+        accepting.Start()
+        Task.Run(Sub()
+                     For i As Integer = 1 To 3
+                         Dim context As Net.HttpListenerContext = accepting.GetContext()
+                         context.Request.InputStream.CopyTo(IO.Stream.Null)
+                         context.Response.StatusCode = 202
+                         context.Response.Close(Text.Encoding.UTF8.GetBytes("Queued"), False)
+                     Next
+                 End Sub)
+        ' An answer left open kept its connection, so the third call waited for a free one.
+        Dim blogs As New Blogs
+        Dim publishing As Task = Task.Run(Sub()
+                                              For i As Integer = 1 To 3
+                                                  Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() blogs.PublishEntry(PublishFormat.MetaWebLog, accepting.Prefixes.First(), "myblog", "ann", "secret", "Hi", "Text"))
+                                                  Assert.Equal("Accepted", ex.Message)
+                                              Next
+                                          End Sub)
+        Dim done As Boolean = publishing.Wait(TimeSpan.FromSeconds(30))
+        accepting.Close()
+        Assert.True(done, "the third call waited for a connection")
+    End Sub
 End Class
