@@ -76,7 +76,7 @@ Public MustInherit Class PublishProvider
 
         Try
             request.UseDefaultCredentials = True
-            request.UserAgent = "My.Blogs"
+            request.UserAgent = PublishProvider.userAgent
             request.Method = "POST"
             request.ContentType = "text/xml"
             request.ProtocolVersion = New Version(1, 0)
@@ -102,10 +102,10 @@ Public MustInherit Class PublishProvider
         request.AutomaticDecompression = System.Net.DecompressionMethods.Deflate
 
         'write the request to the stream
-        Dim __stream As System.IO.Stream = request.GetRequestStream
-        __stream.Write(bytes, 0, bytes.Length)
-        __stream.Flush()
-        __stream.Close()
+        Dim requestStream As System.IO.Stream = request.GetRequestStream
+        requestStream.Write(bytes, 0, bytes.Length)
+        requestStream.Flush()
+        requestStream.Close()
 
         Return request
     End Function
@@ -114,11 +114,10 @@ Public MustInherit Class PublishProvider
         ' Skips the whole UTF-8 preamble, the three-byte byte order mark that ComposeEntry's
         ' writer puts first, and decodes the rest as UTF-8.
         Dim preamble As Integer = System.Text.Encoding.UTF8.GetPreamble().Length
-        Dim sArr(CInt(memStream.Length) - preamble - 1) As Byte
+        Dim bytes(CInt(memStream.Length) - preamble - 1) As Byte
         memStream.Seek(preamble, SeekOrigin.Begin)
-        memStream.Read(sArr, 0, sArr.GetLength(0))
-        Dim str As String = System.Text.Encoding.UTF8.GetString(sArr)
-        Return str
+        memStream.Read(bytes, 0, bytes.GetLength(0))
+        Return System.Text.Encoding.UTF8.GetString(bytes)
     End Function
 
 
@@ -162,7 +161,7 @@ Public MustInherit Class PublishProvider
                     blogID = uri.Segments(seg - 1)
                     ' Only the trailing segment is removed, so a parent of the same name stays.
                     apiURL = apiURL.Remove(apiURL.LastIndexOf(blogID))
-                    blogID = blogID.Trim(CChar("/"))
+                    blogID = blogID.Trim("/"c)
                     If My.Settings.MetablogAPIEndpoint = "" Then
                         apiURL = apiURL + "metablog.aspx"
                     Else
@@ -230,7 +229,6 @@ Public Class MetaWebLogPublishProvider
             Dim postResponse As String = ""
             Dim doc As New XmlDocument
             Dim root As XmlNode
-            Dim description As String
 
             ' With no resolver, DTDs and external entities referenced by the response are not
             ' fetched.
@@ -248,9 +246,8 @@ Public Class MetaWebLogPublishProvider
                 ' member becomes the exception message.
                 root = doc.SelectSingleNode("/methodResponse/fault/value/struct/member[name='faultString']")
 
-                description = "(unable to parse error message)"
                 If root Is Nothing Then
-                    Throw New Exception(description)
+                    Throw New Exception("(unable to parse error message)")
                 Else
                     Throw New Exception(root.Item("value").InnerText)
                 End If
