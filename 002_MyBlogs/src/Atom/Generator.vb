@@ -27,19 +27,16 @@ Public Class Generator
     End Property
     Private urlValue As String
 
-    ''' <summary>
-    ''' Holds the element's text content, even though the backing field is named descriptionValue.
-    ''' </summary>
     Public Property Content() As String
         Get
-            Return descriptionValue
+            Return contentValue
         End Get
         Set(ByVal value As String)
-            descriptionValue = value
+            contentValue = value
         End Set
     End Property
 
-    Private descriptionValue As String
+    Private contentValue As String
 
     Friend Sub Load(ByVal xml As XmlReader)
         ' The attributes are read first, because ReadElementContentAsString moves the reader past

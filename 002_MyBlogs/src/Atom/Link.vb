@@ -58,14 +58,11 @@ Public Class Link
     ''' node.
     ''' </summary>
     Friend Sub Load(ByVal xml As XmlReader)
-        Dim name As String
-
         xml.MoveToFirstAttribute()
         While True
             ' The NodeType check keeps the Select from acting on anything but an attribute node.
             If xml.NodeType = XmlNodeType.Attribute Then
-                name = xml.Name
-                Select Case name
+                Select Case xml.Name
                     Case hrefAttribute
                         Href = xml.Value
                     Case relAttribute
