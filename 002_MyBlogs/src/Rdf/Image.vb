@@ -144,10 +144,10 @@ Namespace Rdf
                 xml.WriteElementString(Image.linkElement, Me.Link)
             End If
             If Me.Width <> String.Empty Then
-                xml.WriteElementString(Image.widthElement, Me.Width.ToString)
+                xml.WriteElementString(Image.widthElement, Me.Width)
             End If
             If Me.Height <> String.Empty Then
-                xml.WriteElementString(Image.heightElement, Me.Height.ToString)
+                xml.WriteElementString(Image.heightElement, Me.Height)
             End If
 
             xml.WriteEndElement()

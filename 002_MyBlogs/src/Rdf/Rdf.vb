@@ -342,7 +342,6 @@ Namespace Rdf
         ''' writes no element for them.
         ''' </summary>
         Friend Sub Save(ByVal xml As XmlWriter)
-            Dim rssUri As String = "http://purl.org/dc/elements/1.1/"
             ' Passing False ignores user overrides of the en-US settings. The sortable pattern
             ' gives yyyy-MM-ddTHH:mm:ss with no offset, so the time zone of dcDate is not
             ' recorded.
@@ -366,55 +365,55 @@ Namespace Rdf
                 xml.WriteElementString(descriptionElement, Description)
             End If
 
-            ' Each Dublin Core element is written by local name in the rssUri namespace. The
+            ' Each Dublin Core element is written by local name in the Dublin Core namespace. The
             ' writer takes the prefix from whatever declaration for that URI is in scope, not from
             ' the qualified keys that Load matches.
             If (dcTitle <> String.Empty) Then
-                xml.WriteElementString(titleElement, rssUri, dcTitle)
+                xml.WriteElementString(titleElement, RdfFeed.dcNamespace, dcTitle)
             End If
             If (dcCreator <> String.Empty) Then
-                xml.WriteElementString("creator", rssUri, dcCreator)
+                xml.WriteElementString("creator", RdfFeed.dcNamespace, dcCreator)
             End If
             If (dcSubject <> String.Empty) Then
-                xml.WriteElementString("subject", rssUri, dcSubject)
+                xml.WriteElementString("subject", RdfFeed.dcNamespace, dcSubject)
             End If
             If (dcDescription <> String.Empty) Then
-                xml.WriteElementString(descriptionElement, rssUri, dcDescription)
+                xml.WriteElementString(descriptionElement, RdfFeed.dcNamespace, dcDescription)
             End If
             If (dcPublisher <> String.Empty) Then
-                xml.WriteElementString("publisher", rssUri, dcPublisher)
+                xml.WriteElementString("publisher", RdfFeed.dcNamespace, dcPublisher)
             End If
             If (dcContributor <> String.Empty) Then
-                xml.WriteElementString("contributor", rssUri, dcContributor)
+                xml.WriteElementString("contributor", RdfFeed.dcNamespace, dcContributor)
             End If
             ' MinValue is the "unset" marker seeded by the constructor, so an entry that really
             ' has that date is never written out.
             If (dcDate <> DateTime.MinValue) Then
-                xml.WriteElementString("date", rssUri, dcDate.ToString(dtfi.SortableDateTimePattern))
+                xml.WriteElementString("date", RdfFeed.dcNamespace, dcDate.ToString(dtfi.SortableDateTimePattern))
             End If
             If (dcType <> String.Empty) Then
-                xml.WriteElementString("type", rssUri, dcType)
+                xml.WriteElementString("type", RdfFeed.dcNamespace, dcType)
             End If
             If (dcFormat <> String.Empty) Then
-                xml.WriteElementString("format", rssUri, dcFormat)
+                xml.WriteElementString("format", RdfFeed.dcNamespace, dcFormat)
             End If
             If (dcIdentifier <> String.Empty) Then
-                xml.WriteElementString("identifier", rssUri, dcIdentifier)
+                xml.WriteElementString("identifier", RdfFeed.dcNamespace, dcIdentifier)
             End If
             If (dcSource <> String.Empty) Then
-                xml.WriteElementString("source", rssUri, dcSource)
+                xml.WriteElementString("source", RdfFeed.dcNamespace, dcSource)
             End If
             If (dcLanguage <> String.Empty) Then
-                xml.WriteElementString("language", rssUri, dcLanguage)
+                xml.WriteElementString("language", RdfFeed.dcNamespace, dcLanguage)
             End If
             If (dcRelation <> String.Empty) Then
-                xml.WriteElementString("relation", rssUri, dcRelation)
+                xml.WriteElementString("relation", RdfFeed.dcNamespace, dcRelation)
             End If
             If (dcCoverage <> String.Empty) Then
-                xml.WriteElementString("coverage", rssUri, dcCoverage)
+                xml.WriteElementString("coverage", RdfFeed.dcNamespace, dcCoverage)
             End If
             If (dcRights <> String.Empty) Then
-                xml.WriteElementString("rights", rssUri, dcRights)
+                xml.WriteElementString("rights", RdfFeed.dcNamespace, dcRights)
             End If
 
             xml.WriteEndElement() 'item
