@@ -36,7 +36,7 @@ Public Class BlogGroup
         ' Closing the reader closes the file or network stream it opened, on every way out.
         Try
             While reader.Read()
-                Dim str As String = String.Empty
+                Dim text As String = String.Empty
                 Dim title As String = String.Empty
                 Dim xmlUrl As String = String.Empty
                 Dim htmlUrl As String = String.Empty
@@ -45,7 +45,7 @@ Public Class BlogGroup
                 If reader.NodeType = XmlNodeType.Element Then
                     ' Lets see if this is a outline element.
                     If reader.Name = "outline" Then
-                        str = reader.GetAttribute("text")
+                        text = reader.GetAttribute("text")
                         title = reader.GetAttribute("title")
                         xmlUrl = reader.GetAttribute("xmlUrl")
                         htmlUrl = reader.GetAttribute("htmlUrl")
@@ -55,8 +55,8 @@ Public Class BlogGroup
                             tmpGroup = New BlogGroup
 
                             ' Name the group after the text attribute, else after the title.
-                            If str <> String.Empty Then
-                                tmpGroup.Name = str
+                            If text <> String.Empty Then
+                                tmpGroup.Name = text
                             ElseIf title <> String.Empty Then
                                 tmpGroup.Name = title
                             Else
@@ -67,11 +67,11 @@ Public Class BlogGroup
                         Else
                             ' A self-closing outline missing either URL is dropped.
                             If xmlUrl <> String.Empty And htmlUrl <> String.Empty Then
-                                Dim c As New BlogInfo
-                                c.Title = title
-                                c.FeedUrl = xmlUrl
-                                c.Url = htmlUrl
-                                tmpGroup.Add(c)
+                                Dim blog As New BlogInfo
+                                blog.Title = title
+                                blog.FeedUrl = xmlUrl
+                                blog.Url = htmlUrl
+                                tmpGroup.Add(blog)
                                 ' Contains compares by reference here. The default group is added on
                                 ' its first blog, and folder groups are already in the list.
                                 If Not groupList.Contains(tmpGroup) Then groupList.Add(tmpGroup)
@@ -98,20 +98,18 @@ Public Class BlogGroup
     ''' </summary>
     Friend Shared Sub WriteOpml(ByVal blogList As List(Of BlogGroup), ByVal url As String)
 
-        Dim rfcDateFormat As Globalization.DateTimeFormatInfo = New System.Globalization.CultureInfo("en-US", False).DateTimeFormat
-
         Dim client As New System.Net.WebClient()
-        Dim o As IO.Stream = Nothing, writer As XmlWriter = Nothing
+        Dim stream As IO.Stream = Nothing, writer As XmlWriter = Nothing
         Dim target As Uri = Nothing
 
         Try
             ' WebClient.OpenWrite on a file waits for a response that never comes.
             If Uri.TryCreate(url, UriKind.Absolute, target) AndAlso Not target.IsFile Then
-                o = client.OpenWrite(url)
+                stream = client.OpenWrite(url)
             Else
-                o = IO.File.Create(If(target Is Nothing, url, target.LocalPath))
+                stream = IO.File.Create(If(target Is Nothing, url, target.LocalPath))
             End If
-            writer = XmlWriter.Create(o)
+            writer = XmlWriter.Create(stream)
 
             writer.WriteStartElement("opml")
             writer.WriteStartElement("body")
@@ -140,7 +138,7 @@ Public Class BlogGroup
             ' The writer is closed before the stream so that its buffered output is flushed into
             ' the stream first.
             If Not writer Is Nothing Then writer.Close()
-            If Not o Is Nothing Then o.Close()
+            If Not stream Is Nothing Then stream.Close()
         End Try
 
     End Sub
