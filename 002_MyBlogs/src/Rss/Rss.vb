@@ -334,7 +334,7 @@ Namespace Rss
         Protected Const titleElement As String = "title"
         Protected Const linkElement As String = "link"
         Protected Const widthElement As String = "width"
-        Protected Const heigthElement As String = "height"
+        Protected Const heightElement As String = "height"
         Private urlValue As String
         Private titleValue As String
         Private linkValue As String
@@ -408,7 +408,7 @@ Namespace Rss
                         Case widthElement
                             ' ReadElementContentAsInt throws if the text is not a valid integer.
                             Width = xml.ReadElementContentAsInt()
-                        Case heigthElement
+                        Case heightElement
                             Height = xml.ReadElementContentAsInt()
                         Case Else
                             xml.Skip()
@@ -434,7 +434,7 @@ Namespace Rss
             xml.WriteElementString(titleElement, Title)
             xml.WriteElementString(linkElement, Link)
             xml.WriteElementString(widthElement, Width.ToString())
-            xml.WriteElementString(heigthElement, Height.ToString())
+            xml.WriteElementString(heightElement, Height.ToString())
             xml.WriteEndElement() 'image
         End Sub
     End Class
