@@ -132,4 +132,13 @@ Public MustInherit Class Feed
         End If
         Return Date.MinValue
     End Function
+
+    ''' <summary>
+    ''' Writes a date as RFC 1123 text in GMT, with the en-US culture's English day and month names
+    ''' (user overrides off), so the text is the same on every machine.
+    ''' </summary>
+    Friend Shared Function FormatDate(ByVal value As Date) As String
+        Dim culture As New CultureInfo("en-US", False)
+        Return value.ToUniversalTime().ToString(culture.DateTimeFormat.RFC1123Pattern, culture)
+    End Function
 End Class

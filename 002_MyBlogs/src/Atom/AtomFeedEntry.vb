@@ -239,10 +239,6 @@ Public Class AtomFeedEntry
     End Sub
 
     Friend Sub Save(ByVal xml As XmlWriter)
-        ' Uses en-US with user overrides off, so the day and month names in the RFC1123 text are
-        ' the same on every machine. Dates are turned into GMT, which the pattern names.
-        Dim rfcDateFormat As Globalization.DateTimeFormatInfo = New System.Globalization.CultureInfo("en-US", False).DateTimeFormat
-
         xml.WriteStartElement(entryElement)
         ' Unset values are left out. Because VB's <> treats Nothing as equal to String.Empty, a
         ' Nothing title is left out too.
@@ -252,9 +248,9 @@ Public Class AtomFeedEntry
         If Not Me.Contributor Is Nothing Then Me.Contributor.Save(xml)
         If Me.Id <> String.Empty Then xml.WriteElementString(idElement, Me.Id) 'required
         ' Date.MinValue is the "never set" marker seeded by the constructor.
-        If Me.Modified <> Date.MinValue Then xml.WriteElementString(modifiedElement, Me.Modified.ToUniversalTime().ToString(rfcDateFormat.RFC1123Pattern, rfcDateFormat))
-        If Me.Issued <> Date.MinValue Then xml.WriteElementString(issuedElement, Me.Issued.ToUniversalTime().ToString(rfcDateFormat.RFC1123Pattern, rfcDateFormat))
-        If Me.Created <> Date.MinValue Then xml.WriteElementString(createdElement, Me.Created.ToUniversalTime().ToString(rfcDateFormat.RFC1123Pattern, rfcDateFormat))
+        If Me.Modified <> Date.MinValue Then xml.WriteElementString(modifiedElement, MyBlogs.Feed.FormatDate(Me.Modified))
+        If Me.Issued <> Date.MinValue Then xml.WriteElementString(issuedElement, MyBlogs.Feed.FormatDate(Me.Issued))
+        If Me.Created <> Date.MinValue Then xml.WriteElementString(createdElement, MyBlogs.Feed.FormatDate(Me.Created))
         If Me.Summary <> String.Empty Then xml.WriteElementString(summaryElement, Me.Description)
         If Me.Content <> String.Empty Then xml.WriteElementString(contentElement, Me.Content)
 

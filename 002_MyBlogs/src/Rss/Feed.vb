@@ -1,5 +1,4 @@
 Imports System.Xml
-Imports System.Globalization
 
 Namespace Rss
     ''' <summary>
@@ -300,10 +299,6 @@ Namespace Rss
         End Sub
 
         Friend Sub Save(ByVal xml As XmlWriter)
-            ' The culture supplies the RFC 1123 pattern and its English day and month names. False
-            ' turns off user overrides of that culture.
-            Dim culture As New CultureInfo("en-US", False)
-
             xml.WriteStartElement(ItemElement)
 
             'The title usually displayed.
@@ -345,7 +340,7 @@ Namespace Rss
 
             ' Date.MinValue means no pubDate was set, so the element is omitted.
             If PubDate <> Date.MinValue Then
-                xml.WriteElementString(PubDateElement, PubDate.ToUniversalTime().ToString(culture.DateTimeFormat.RFC1123Pattern, culture))
+                xml.WriteElementString(PubDateElement, MyBlogs.Feed.FormatDate(PubDate))
             End If
 
             'The original RSS feed that this post came from.
